@@ -13,7 +13,7 @@ Module t_prj
                 Debug.Print(folderDialog.SelectedPath)
                 ' A trailing separator is added because file names are appended by plain
                 ' concatenation.
-                cheminDuProjet = folderDialog.SelectedPath & "\"
+                cheminDuProjet = folderDialog.SelectedPath & Path.DirectorySeparatorChar
             End If
         End Using
 
