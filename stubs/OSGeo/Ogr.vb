@@ -199,14 +199,13 @@ Namespace OSGeo.OGR
 
     Public Class Geometry
         Friend ReadOnly Handle As IntPtr
-        Private SpatialReference As OSR.SpatialReference
 
         Public Sub New(type As wkbGeometryType)
             Handle = OGR_G_CreateGeometry(type)
         End Sub
 
+        ''' <summary>The geometry takes its own reference to it.</summary>
         Public Sub AssignSpatialReference(reference As OSR.SpatialReference)
-            SpatialReference = reference
             OGR_G_AssignSpatialReference(Handle, reference.Handle)
         End Sub
 
