@@ -53,6 +53,24 @@ Public Class VivaxerTests
         End Using
     End Sub
 
+    <Fact>
+    Sub LeBoutonCallatoOuvrePuisFermeLePortSerie()
+        BaseDeRegistreCommun.EcrireOption("prj_surveyor_gpkg", CopieModele())
+        Using fenetre As New Vivaxer
+            fenetre.Show()
+            fenetre.BT_Connect.PerformClick()
+            Attendre(Function() fenetre.LB_Connect.Text = "Connected (No Data)")
+            fenetre.BT_Connect.PerformClick()
+            Attendre(Function() fenetre.LB_Connect.Text = "COM Disconnected")
+
+            ' With no port selected, the link stays down; the blank text waits for the next watchdog tick.
+            fenetre.CB_COM.SelectedIndex = -1
+            fenetre.LB_Connect.Text = ""
+            fenetre.BT_Connect.PerformClick()
+            Attendre(Function() fenetre.LB_Connect.Text = "COM Disconnected")
+        End Using
+    End Sub
+
     Private Sub Envoyer(flux As NetworkStream, texte As String)
         Dim octets = Encoding.ASCII.GetBytes(texte)
         flux.Write(octets, 0, octets.Length)
