@@ -162,6 +162,7 @@ Module MesSqlite
                 ' geoind is the position of "geom" in ListFieldSelect, which equals its column
                 ' index in Madt because the builder emits the fields in that order.
                 For Each item In ListFieldSelect
+                    ListOfname.Add(item)
                     If item = "geom" Then
                         geoind = ind
                         geoOpt = True
@@ -174,8 +175,9 @@ Module MesSqlite
             ' pour creer la requete qui extrait la geometrie du point 
             Dim LisfOfGeom As New List(Of String)
             If geoOpt Then
-                ' The WKT values are paired with Madt rows by position N.
-                Dim sqlgeo As String = "SELECT  AsText(geom)  FROM " & table
+                ' The WKT values are paired with Madt rows by position N, so they are read with the
+                ' same conditions.
+                Dim sqlgeo As String = Slite_QueryString_Buyilder(table, New List(Of String) From {"geom"}, ListCondFIeld, ListCondValues, listOperateur)
                 Dim MaDataAdapter2 As New SQLiteDataAdapter(sqlgeo, BaseConn)
                 'remplir le table avec  les enregistrements
                 MaDataAdapter2.Fill(madt2)
@@ -206,6 +208,7 @@ Module MesSqlite
             BaseConn.Close()
         End Try
 
+        BaseConn.Close()
         Return ListOfValues
 
     End Function
@@ -271,10 +274,11 @@ Module MesSqlite
             For Each Row As DataRow In Madt.Rows
                 Dim ListOfValue As New List(Of String)
                 For K As Integer = 0 To ListOfname.Count - 1
+                    ' The select leaves geom out, so the other columns are read by name.
                     If K = geoind Then
                         ListOfValue.Add(LisfOfGeom(N))
-                    Else
-                        ListOfValue.Add(Row.ItemArray(K).ToString)
+                    ElseIf ListOfname(K) <> "geom" Then
+                        ListOfValue.Add(Row(ListOfname(K)).ToString)
                     End If
 
                 Next
@@ -313,6 +317,7 @@ Module MesSqlite
         Catch ex As Exception
             BaseConn.Close()
         End Try
+        BaseConn.Close()
         Return ListOfValues
     End Function
 
@@ -333,6 +338,7 @@ Module MesSqlite
             For Each Row As DataRow In Madt.Rows
                 listtable.Add(Row.ItemArray(0).ToString)
             Next
+            BaseConn.Close()
         Catch ex As Exception
             BaseConn.Close()
             BaseConn.Dispose()
@@ -471,6 +477,7 @@ Module MesSqlite
         End If
 
         'creation des valeurs dans le data set
+        Slite_Insert_FromLList_P = True
         For Each cmd As SQLiteCommand In ListOfCommand
             ' Each command runs in its own transaction. On the first failure that command is
             ' rolled back and the loop stops, while rows committed before it stay in the table.
@@ -481,6 +488,7 @@ Module MesSqlite
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
                 transaction.Rollback()
+                Slite_Insert_FromLList_P = False
                 Exit For
             End Try
             transaction.Commit()
@@ -519,6 +527,7 @@ Module MesSqlite
         End If
 
         'creation des valeurs dans le data set
+        Slite_Insert_Row_FromLList_P = True
         For Each cmd As SQLiteCommand In ListOfCommand
             Dim transaction = connection.BeginTransaction()
             Try
@@ -527,6 +536,7 @@ Module MesSqlite
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
                 transaction.Rollback()
+                Slite_Insert_Row_FromLList_P = False
                 Exit For
             End Try
             transaction.Commit()
@@ -553,6 +563,7 @@ Module MesSqlite
         Dim cmd2 As New SQLiteCommand(Query, connection)
         cmd2.ExecuteNonQuery()
         connection.Close()
+        Return True
     End Function
 
     ''' <summary>
@@ -730,7 +741,8 @@ Module MesSqlite
             Return Val
         End If
         ' si la valeur n'est pas nulle 
-        If Not Val = "" Then
+        ' CStr lets numbers and booleans be compared with the empty string.
+        If Not CStr(Val) = "" Then
             ' si le champ est de type date 
             If MaCar.Type = "DATE" Then
                 Try
@@ -781,28 +793,30 @@ Module MesSqlite
                 ' si le champ est de type bigint
             ElseIf MaCar.Type = "BIGINT" Then
                 Try
-                    ' CInt keeps BIGINT values within the Int32 range, so larger values overflow
-                    ' and return Nothing. Fractions are rounded to even, so "2.5" gives 2.
-                    ResVal = CInt(Val)
+                    ' CLng takes the whole 64-bit range. Fractions are rounded to even, so "2.5"
+                    ' gives 2.
+                    ResVal = CLng(Val)
                 Catch ex As Exception
                     Return Nothing
                 End Try
                 ' si le champ est de type integer 
             ElseIf MaCar.Type = "INTEGER" Then
                 Try
-                    ResVal = CInt(Val)
+                    ResVal = CLng(Val)
                 Catch ex As Exception
                     Return Nothing
                 End Try
                 ' si le champ est de type varchar
             ElseIf MaCar.Type = "VARCHAR" Then
                 Try
-                    If Val = "" Then
+                    If CStr(Val) = "" Then
                         ResVal = Nothing
+                    ElseIf IsNothing(MaCar.Size) Then
+                        ' With no declared length, the text is kept whole.
+                        ResVal = Val
                     Else
                         ' Text is cut to Size characters, so VARCHAR(5) turns "abcdefg" into
-                        ' "abcde". With no declared length, Size is Nothing, CInt gives 0 and the
-                        ' result is an empty string.
+                        ' "abcde".
                         ResVal = Left(Val, CInt(MaCar.Size))
                     End If
                 Catch ex As Exception
@@ -857,6 +871,8 @@ Module MesSqlite
 
                 ListOfColName.Add(ligneOfColName)
             End While
+            reader.Close()
+            connection.Close()
             Return ListOfColName
 
         Catch ex As Exception
@@ -895,6 +911,8 @@ Module MesSqlite
                 ' Afficher le nom de la colonne
                 ListOfColName.Add(reader("name").ToString)
             End While
+            reader.Close()
+            connection.Close()
             Return ListOfColName
         Catch ex As Exception
             ' Afficher une erreur si la connexion échoue
@@ -1006,11 +1024,13 @@ Module MesSqlite
             Dim I As Integer = 0
             ' listOperateur and ListCondValues are read with the same index as ListCondFIeld, so
             ' each needs at least as many entries.
+            ' ind now counts the conditions written, so a skipped geom condition adds no AND.
+            ind = 0
             For Each FieldCond In ListCondFIeld
-                If I > 0 Then
-                    ssql += "AND "
-                End If
                 If FieldCond <> "geom" Then
+                    If ind > 0 Then
+                        ssql += "AND "
+                    End If
                     If listOperateur(I) = "LIKE" Then
                         ' LIKE conditions get a trailing % and so match by prefix, e.g. value
                         ' "Ab'c" gives name LIKE 'Ab''c%'. Values are inlined as quoted literals
@@ -1019,8 +1039,8 @@ Module MesSqlite
                     Else
                         ssql += FieldCond & " " & listOperateur(I) & " '" & Replace(ListCondValues(I), "'", "''") & "'"
                     End If
+                    ind += 1
                 End If
-                ind += 1
                 I += 1
             Next
         End If
