@@ -37,7 +37,7 @@ Module t_gkg_det_insert
         LsVal.Add(y_geoj)
         LsVal.Add(x_geoj)
         LsVal.Add(HCanne)
-        LsVal.Add(Date.Now.ToString("yyyy:MM:dd HH:mm:ss:fff"))
+        LsVal.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss.fff"))
         ' The insert takes a list of rows, so the single row is wrapped in an outer list.
         LsValGetSet.Add(LsVal)
 
@@ -167,7 +167,6 @@ Module t_gkg_det_insert
             Using bw As New BinaryWriter(ms)
                 bw.Write(CByte(1))
                 bw.Write(CUInt(1))
-                bw.Write(CUInt(536875238))
                 bw.Write(lon)              ' X = longitude
                 bw.Write(lat)              ' Y = latitude
             End Using

@@ -11,10 +11,13 @@ Module t_osgeo
         Ogr.RegisterAll()
     End Sub
 
-    Function OSGeo_Open_Layer(gpkgPath As String, GpkgTable As String) As Layer
+    ''' <summary>
+    ''' The data source is handed back through datasource, for the caller to dispose when done.
+    ''' </summary>
+    Function OSGeo_Open_Layer(gpkgPath As String, GpkgTable As String, Optional ByRef datasource As DataSource = Nothing) As Layer
         InitOgr()
         ' Update mode is required because callers create features on the returned layer.
-        Dim datasource As DataSource = Ogr.Open(gpkgPath, 1)
+        datasource = Ogr.Open(gpkgPath, 1)
         '1 = Readwrite
         ' Vérification si le DataSource est null (le fichier n'existe pas)
         If datasource Is Nothing Then Return Nothing
@@ -28,7 +31,9 @@ Module t_osgeo
     ''' Pairs LsCol and lsVal by position and throws when OGR reports a non-zero error on insert.
     ''' </summary>
     Public Sub OSGeo_add_point_feature_fromList(GpkgFichier As String, GpkgTable As String, LsCol As List(Of String), lsVal As List(Of Object), pnt As Point2d)
-        Dim layer As Layer = OSGeo_Open_Layer(GpkgFichier, GpkgTable)
+        Dim datasource As DataSource = Nothing
+        Dim layer As Layer = OSGeo_Open_Layer(GpkgFichier, GpkgTable, datasource)
+        If layer Is Nothing Then Throw New Exception("Couche " & GpkgTable & " absente de " & GpkgFichier)
         Dim layerDefn = layer.GetLayerDefn() ' Définition des attributs de la couche
         Dim feature As New Feature(layerDefn) ' Créer une nouvelle feature en utilisant la définition
         Dim lsColVal As New List(Of List(Of Object))
@@ -46,6 +51,8 @@ Module t_osgeo
         geometry.AddPoint_2D(pnt.X, pnt.Y)
         feature.SetGeometry(geometry)
         Dim res As Integer = layer.CreateFeature(feature)
+        ' Closing the data source writes the changes and releases the file.
+        datasource.Dispose()
         If res <> 0 Then
             Throw New Exception("Erreur insertion feature Detector")
         End If
@@ -96,9 +103,9 @@ Module t_osgeo
         Try
             If Coltype.ToLower.Contains("string") Then Return Val.ToString
             If Coltype.ToLower.Contains("integer") Then If Not Val = "" Then Return CInt(Val) Else Return 0
-            ' CDbl uses the current culture, so "." is turned into "," first, e.g. "91.1" becomes
-            ' "91,1".
-            If Coltype.ToLower.Contains("real") Then Return CDbl(Replace(Val, ".", ","))
+            ' CDbl uses the current culture, so "." is turned into its decimal separator first, e.g.
+            ' "91.1" becomes "91,1" in French.
+            If Coltype.ToLower.Contains("real") Then Return CDbl(Replace(Val, ".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
             If Coltype.ToLower.Contains("date") Then Return Val.ToString
         Catch ex As Exception
             ' On a conversion error, string columns get ""; every other type, and any type not

@@ -85,7 +85,7 @@ Namespace OSGeo.OGR
         End Function
     End Class
 
-    ''' <summary>Closed, and its changes written, when no layer of it is in use any more.</summary>
+    ''' <summary>Closed, and its changes written, by Dispose, or else when no layer of it is in use any more.</summary>
     Public Class DataSource
         Friend ReadOnly Handle As IntPtr
 
@@ -98,6 +98,11 @@ Namespace OSGeo.OGR
             If layer = IntPtr.Zero Then Return Nothing
             Return New Layer(layer, Me)
         End Function
+
+        Public Sub Dispose()
+            OGR_DS_Destroy(Handle)
+            GC.SuppressFinalize(Me)
+        End Sub
 
         Protected Overrides Sub Finalize()
             OGR_DS_Destroy(Handle)

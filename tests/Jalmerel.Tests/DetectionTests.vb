@@ -16,8 +16,23 @@ Public Class DetectionTests
         Dim point = LirePoint(detection("geom"))
         Assert.Equal({4326, -1.9386, 48.1375}, point.Select(Function(v) Math.Round(v, 4)))
 
-        t_gkg_det_insert.gpkg_test(gpkg)
-        Assert.Equal(2, LireDetections(gpkg).Count)
+        ' Where the decimal separator is a dot, as in English.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Try
+            t_gkg_det_insert.gpkg_test(gpkg)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        detection = LireDetections(gpkg)(1)
+        Assert.Equal({91.1, 48.1375, -1.9386}, {"gps_alt_geoide", "gps_lat_dec", "gps_long_dec"}.Select(Function(c) Math.Round(CDbl(detection(c)), 4)))
+    End Sub
+
+    <Fact>
+    Sub CreateGpkgPointWkb_EcritUnPointWkb()
+        Dim wkb = t_gkg_det_insert.CreateGpkgPointWkb(-1.9386, 48.1375)
+        Assert.Equal(21, wkb.Length)
+        Assert.Equal({1.0, 1.0, -1.9386, 48.1375}, {wkb(0), BitConverter.ToUInt32(wkb, 1), BitConverter.ToDouble(wkb, 5), BitConverter.ToDouble(wkb, 13)})
     End Sub
 
     <Fact>
