@@ -16,6 +16,7 @@ Public Class Vivaxer
     Private gpsRunning As Boolean = False
 
     Private sp As SerialPort
+    Private comBuffer As String = ""
 
     Private lastDataTime As DateTime = DateTime.MinValue ' Dernière trame reçue
     Private watchdog As New System.Windows.Forms.Timer() ' Timer de sécurité
@@ -82,6 +83,13 @@ Public Class Vivaxer
         BaseDeRegistreCommun.EcrireOption("TCP_Port", TB_Port.Text)
         BaseDeRegistreCommun.EcrireOption("FormatTrame", TB_Trame.Text)
         BaseDeRegistreCommun.EcrireOption("HauteurCanne", CB_Canne.Text)
+        watchdog.Stop()
+        StopGPS()
+        ' The GPS thread writes its last message to the window before it ends.
+        Do While gpsThread IsNot Nothing AndAlso gpsThread.IsAlive
+            Application.DoEvents()
+        Loop
+        Disconnect()
     End Sub
     Private Sub LoadCOM()
         CB_COM.Items.Clear()
@@ -114,6 +122,7 @@ Public Class Vivaxer
             End If
             comConnected = False
             deviceAlive = False
+            comBuffer = ""
         Catch ex As Exception
         End Try
     End Sub
@@ -124,11 +133,15 @@ Public Class Vivaxer
         ' goes to whichever project is recorded there at that moment.
         prj_gpkg_used = BaseDeRegistreCommun.LireOption("prj_surveyor_gpkg")
         Try
-            Dim data As String = sp.ReadExisting()
+            ' A frame ends with a line ending: what came up to the last one is handled as one
+            ' detection, with line endings removed, and the rest waits for the next reception.
+            comBuffer &= sp.ReadExisting()
+            Dim fin As Integer = comBuffer.LastIndexOfAny({ControlChars.Cr, ControlChars.Lf})
+            If fin < 0 Then Exit Sub
+            Dim data As String = comBuffer.Substring(0, fin)
+            comBuffer = comBuffer.Substring(fin + 1)
             If String.IsNullOrWhiteSpace(data) Then Exit Sub
 
-            ' Whatever ReadExisting returned is handled as one detection, with line endings
-            ' removed.
             data = data.Replace(vbCr, "").Replace(vbLf, "")
             Debug.Print(data)
 
@@ -164,7 +177,11 @@ Public Class Vivaxer
 
                            TB_Detec.AppendText(Now.ToString & " Trame envoyée au Geopackage : " & CB_Canne.Text & Environment.NewLine)
 
-                           t_gkg_det_insert.gpkg_insert_row_gdal(prj_gpkg_used, data, vivaxlastGPGGAtmp, CB_Canne.Text)
+                           Try
+                               t_gkg_det_insert.gpkg_insert_row_gdal(prj_gpkg_used, data, vivaxlastGPGGAtmp, CB_Canne.Text)
+                           Catch ex As Exception
+                               Log("Erreur Geopackage : " & ex.Message)
+                           End Try
                        End If
 
                    End Sub)
@@ -227,7 +244,8 @@ Public Class Vivaxer
             While gpsRunning AndAlso gpsClient IsNot Nothing AndAlso gpsClient.Connected
 
                 Dim bytesRead As Integer = gpsStream.Read(buffer, 0, buffer.Length)
-                If bytesRead <= 0 Then Continue While
+                ' Zero bytes means the GPS server closed the connection.
+                If bytesRead <= 0 Then Exit While
 
 
                 Dim data As String = Encoding.ASCII.GetString(buffer, 0, bytesRead)

@@ -14,6 +14,9 @@ Module t_prj
                 ' A trailing separator is added because file names are appended by plain
                 ' concatenation.
                 cheminDuProjet = folderDialog.SelectedPath & Path.DirectorySeparatorChar
+            Else
+                ' Cancelled: nothing is copied and the saved project stays.
+                Return ""
             End If
         End Using
 
@@ -39,11 +42,14 @@ Module t_prj
             If openFileDialog.ShowDialog() = DialogResult.OK Then
                 Debug.Print(openFileDialog.FileName)
                 Dim gpkg = openFileDialog.FileName
-                If Not IsNothing(OSGeo_Open_Layer(gpkg, "Detector")) Then
+                Dim datasource As OSGeo.OGR.DataSource = Nothing
+                Dim layer = OSGeo_Open_Layer(gpkg, "Detector", datasource)
+                datasource?.Dispose()
+                If Not IsNothing(layer) Then
                     BaseDeRegistreCommun.EcrireOption("prj_surveyor_gpkg", gpkg)
                     ' An existing .qgz beside the GeoPackage is kept; the template is copied only
                     ' when none is there.
-                    If Not File.Exists(Replace(gpkg, "gpkg", "qgz")) Then File.Copy("C:\Wellevio\_detc\_res\Surveyor.qgz", Replace(gpkg, "gpkg", "qgz"), True)
+                    If Not File.Exists(Path.ChangeExtension(gpkg, "qgz")) Then File.Copy("C:\Wellevio\_detc\_res\Surveyor.qgz", Path.ChangeExtension(gpkg, "qgz"), True)
                     Return True
                 Else
                     Return False

@@ -23,6 +23,10 @@ Public Class ProjetTests
             gpkg = Path.Combine(autre, "Surveyor.gpkg")
             Assert.EndsWith(gpkg & Environment.NewLine, fenetre.TB_Log.Text)
             Assert.True(t_prj.prj_exists(BaseDeRegistreCommun.LireOption("prj_surveyor_gpkg")))
+
+            RepondreAuDialogue(Sub(dialogue) Cliquer(dialogue, "Cancel"))
+            fenetre.BT_new.PerformClick()
+            Assert.Equal(gpkg, BaseDeRegistreCommun.LireOption("prj_surveyor_gpkg"))
         End Using
     End Sub
 

@@ -12,9 +12,7 @@ Public Class VivaxerTests
         ecoute.Start()
         Using fenetre As New Vivaxer
             fenetre.Show()
-            fenetre.TB_IP.Text = "127.0.0.1"
-            fenetre.TB_Port.Text = CType(ecoute.LocalEndpoint, IPEndPoint).Port.ToString
-            fenetre.BT_Listen.PerformClick()
+            EcouterLeGps(fenetre, ecoute)
             Using client = ecoute.AcceptTcpClient(), flux = client.GetStream()
                 Dim debut = "$GPGSV,3,1,11,03,03,111,00*74" & vbCrLf & "$GPGGA,165749,4808.2"
                 Envoyer(flux, debut)
@@ -27,6 +25,29 @@ Public Class VivaxerTests
 
                 fenetre.BT_Listen.PerformClick()
                 Attendre(Function() fenetre.TB_LOG_GPS.Text.Contains("GPS ERROR"))
+                client.ReceiveTimeout = 5000
+                Assert.Equal(0, flux.Read(New Byte(9) {}, 0, 10))
+            End Using
+
+            ' The GPS server closes the connection: the reading ends.
+            fenetre.BT_Listen.PerformClick()
+            ecoute.AcceptTcpClient().Close()
+            Dim lecture = CType(GetType(Vivaxer).GetField("gpsThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fenetre), Thread)
+            Attendre(Function() Not lecture.IsAlive)
+        End Using
+        ecoute.Stop()
+    End Sub
+
+    <Fact>
+    Sub FermerLaFenetreArreteLeGps()
+        BaseDeRegistreCommun.EcrireOption("prj_surveyor_gpkg", CopieModele())
+        Dim ecoute As New TcpListener(IPAddress.Loopback, 0)
+        ecoute.Start()
+        Using fenetre As New Vivaxer
+            fenetre.Show()
+            EcouterLeGps(fenetre, ecoute)
+            Using client = ecoute.AcceptTcpClient(), flux = client.GetStream()
+                fenetre.Close()
                 client.ReceiveTimeout = 5000
                 Assert.Equal(0, flux.Read(New Byte(9) {}, 0, 10))
             End Using
@@ -69,6 +90,12 @@ Public Class VivaxerTests
             fenetre.BT_Connect.PerformClick()
             Attendre(Function() fenetre.LB_Connect.Text = "COM Disconnected")
         End Using
+    End Sub
+
+    Private Sub EcouterLeGps(fenetre As Vivaxer, ecoute As TcpListener)
+        fenetre.TB_IP.Text = "127.0.0.1"
+        fenetre.TB_Port.Text = CType(ecoute.LocalEndpoint, IPEndPoint).Port.ToString
+        fenetre.BT_Listen.PerformClick()
     End Sub
 
     Private Sub Envoyer(flux As NetworkStream, texte As String)
