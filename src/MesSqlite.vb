@@ -1,8 +1,5 @@
 Imports System.Data
 Imports System.Data.SQLite
-Imports System.Net.Security
-Imports OSGeo.GDAL
-Imports Jalmerel.GeneFonct
 
 Module MesSqlite
     Public Structure FieldCar
@@ -107,7 +104,7 @@ Module MesSqlite
             ReDim Preserve Tableau(Madt.Columns.Count - 1, Madt.Rows.Count)
 
             For J = 0 To Madt.Columns.Count - 1
-                Tableau(J, 0) = Madt.Columns(J).ColumnName.ToString
+                Tableau(J, 0) = Madt.Columns(J).ColumnName
             Next
             Dim N As Integer = 1
             For Each LigneMadt As DataRow In Madt.Rows
@@ -147,7 +144,7 @@ Module MesSqlite
             Dim Madt As New DataTable
             Dim madt2 As New DataTable
             'Creation de  la requete
-            Dim sql As String = Slite_QueryString_Buyilder(table, ListFieldSelect, ListCondFIeld, ListCondValues, listOperateur)
+            Dim sql As String = Slite_QueryString_Builder(table, ListFieldSelect, ListCondFIeld, ListCondValues, listOperateur)
             Dim MaDataAdapter As New SQLiteDataAdapter(sql, BaseConn)
             'remplir le table avec  les enregistrements
             MaDataAdapter.Fill(Madt)
@@ -173,17 +170,17 @@ Module MesSqlite
                 ListOfValues.Add(ListOfname)
             End If
             ' pour creer la requete qui extrait la geometrie du point 
-            Dim LisfOfGeom As New List(Of String)
+            Dim ListOfGeom As New List(Of String)
             If geoOpt Then
                 ' The WKT values are paired with Madt rows by position N, so they are read with the
                 ' same conditions.
-                Dim sqlgeo As String = Slite_QueryString_Buyilder(table, New List(Of String) From {"geom"}, ListCondFIeld, ListCondValues, listOperateur)
+                Dim sqlgeo As String = Slite_QueryString_Builder(table, New List(Of String) From {"geom"}, ListCondFIeld, ListCondValues, listOperateur)
                 Dim MaDataAdapter2 As New SQLiteDataAdapter(sqlgeo, BaseConn)
                 'remplir le table avec  les enregistrements
                 MaDataAdapter2.Fill(madt2)
                 Debug.Print("")
                 For Each Row As DataRow In madt2.Rows
-                    LisfOfGeom.Add(Row.ItemArray(0))
+                    ListOfGeom.Add(Row.ItemArray(0))
                 Next
                 Debug.Print("")
             End If
@@ -193,7 +190,7 @@ Module MesSqlite
                 Dim ListOfValue As New List(Of String)
                 For K As Integer = 0 To Madt.Columns.Count - 1
                     If K = geoind Then
-                        ListOfValue.Add(LisfOfGeom(N))
+                        ListOfValue.Add(ListOfGeom(N))
                     Else
                         ListOfValue.Add(Row.ItemArray(K).ToString)
                     End If
@@ -222,8 +219,7 @@ Module MesSqlite
         Dim sqlcmd As New SQLiteCommand
         Dim geoOpt As Boolean = False
 
-        Dim ListOfname As New List(Of String)
-        ListOfname = Slite_GetColName(Base, Table)
+        Dim ListOfname As List(Of String) = Slite_GetColName(Base, Table)
         Dim ListOfValues As New List(Of List(Of String))
         Try
 
@@ -247,7 +243,7 @@ Module MesSqlite
                 Dim ind As Integer = 0
                 For Each item In ListOfname
                     ListOfnamewithtype.Add(item)
-                    If item.ToString = "geom" Then
+                    If item = "geom" Then
                         geoind = ind
                         geoOpt = True
                     End If
@@ -257,7 +253,7 @@ Module MesSqlite
                 ListOfValues.Add(ListOfnamewithtype)
             End If
             ' pour creer la requete qui extrait la geometrie du point 
-            Dim LisfOfGeom As New List(Of String)
+            Dim ListOfGeom As New List(Of String)
             If geoOpt Then
                 Dim sqlgeo As String = "SELECT  AsText(geom)  FROM " & Table
                 Dim MaDataAdapter2 As New SQLiteDataAdapter(sqlgeo, BaseConn)
@@ -265,7 +261,7 @@ Module MesSqlite
                 MaDataAdapter2.Fill(madt2)
                 Debug.Print("")
                 For Each Row As DataRow In madt2.Rows
-                    LisfOfGeom.Add(Row.ItemArray(0))
+                    ListOfGeom.Add(Row.ItemArray(0))
                 Next
                 Debug.Print("")
             End If
@@ -276,7 +272,7 @@ Module MesSqlite
                 For K As Integer = 0 To ListOfname.Count - 1
                     ' The select leaves geom out, so the other columns are read by name.
                     If K = geoind Then
-                        ListOfValue.Add(LisfOfGeom(N))
+                        ListOfValue.Add(ListOfGeom(N))
                     ElseIf ListOfname(K) <> "geom" Then
                         ListOfValue.Add(Row(ListOfname(K)).ToString)
                     End If
@@ -453,12 +449,11 @@ Module MesSqlite
         If FlushOption Then
             ' The deletion is committed on its own connection before any command is built, so a
             ' later failure leaves the table emptied.
-            Dim rr As Boolean = Slite_DeleteAllRecords(BaseStr, TblStr)
+            Slite_DeleteAllRecords(BaseStr, TblStr)
         End If
 
         'recuperer le type des champs de la table 
-        Dim ListOfDefaultCar As New List(Of List(Of String))
-        ListOfDefaultCar = Slite_GetColType(BaseStr, TblStr)
+        Dim ListOfDefaultCar As List(Of List(Of String)) = Slite_GetColType(BaseStr, TblStr)
         ' preparation de la strctures des datasets 
         Dim ConnString As String = "DataSource=" & BaseStr & ";"
         Dim connection = New SQLiteConnection(ConnString)
@@ -500,12 +495,11 @@ Module MesSqlite
     Function Slite_Insert_Row_FromLList_P(ByVal BaseStr As String, ByVal TblStr As String, ByVal ListOfTags As List(Of String), ByVal ListOfValues As List(Of Object), ByVal FlushOption As Boolean, ByVal Operation As String, ByVal LineStart As Integer, ByVal ListCondFIels As List(Of String), ByVal ListCondVal As List(Of String)) As Boolean
         ' Deleteion eventuel du contenu de la table
         If FlushOption Then
-            Dim rr As Boolean = Slite_DeleteAllRecords(BaseStr, TblStr)
+            Slite_DeleteAllRecords(BaseStr, TblStr)
         End If
 
         'recuperer le type des champs de la table 
-        Dim ListOfDefaultCar As New List(Of List(Of String))
-        ListOfDefaultCar = Slite_GetColType(BaseStr, TblStr)
+        Dim ListOfDefaultCar As List(Of List(Of String)) = Slite_GetColType(BaseStr, TblStr)
         ' preparation de la strctures des datasets 
         Dim ConnString As String = "DataSource=" & BaseStr & ";"
         Dim connection = New SQLiteConnection(ConnString)
@@ -1000,7 +994,7 @@ Module MesSqlite
     ''' <param name="ListCondValues"></param>
     ''' <param name="listOperateur"></param>
     ''' <returns></returns>
-    Function Slite_QueryString_Buyilder(table As String, ListFieldSelect As List(Of String), ListCondFIeld As List(Of String), ListCondValues As List(Of String), listOperateur As List(Of String)) As String
+    Function Slite_QueryString_Builder(table As String, ListFieldSelect As List(Of String), ListCondFIeld As List(Of String), ListCondValues As List(Of String), listOperateur As List(Of String)) As String
 
         Dim ssql = "SELECT "
         ' partie ou on met les valeurs
@@ -1085,10 +1079,10 @@ Module MesSqlite
 
     '''Fonction de creation d'une requete sql de selectioin des elemets de la requete 
     Function Slite_Query_Selectall_builder(ByVal TblStr As String, ByVal Listcol As List(Of String))
-        Dim Toto As Integer = 0
+        Dim ind As Integer = 0
         Dim lig1 As String = "SELECT "
         For Each item In Listcol
-            If Toto > 0 Then
+            If ind > 0 Then
                 If item <> "geom" Then lig1 += ","
             End If
             ' The geom column is left out of the select list.
@@ -1096,7 +1090,7 @@ Module MesSqlite
                 lig1 += item
             End If
 
-            Toto += 1
+            ind += 1
         Next
         lig1 += " FROM " & TblStr
 
@@ -1104,13 +1098,13 @@ Module MesSqlite
     End Function
     '''Fonction de creation d'une requete sql de selectioin des elemets de la requete 
     Function Slite_Query_Selectall_builder2(ByVal TblStr As String, ByVal Listcol As List(Of String)) As String
-        Dim Toto As Integer = 0
+        Dim ind As Integer = 0
         Dim lig1 As String = "SELECT "
         For Each item In Listcol
-            ' The geom column is left out. Toto counts only emitted columns, so a leading geom
+            ' The geom column is left out. ind counts only emitted columns, so a leading geom
             ' does not produce a stray comma.
             If item <> "geom" Then
-                If Toto > 0 Then
+                If ind > 0 Then
                     lig1 += ","
                 End If
                 Dim Bitem = item.ToLower
@@ -1120,7 +1114,7 @@ Module MesSqlite
                 Else
                     lig1 += item
                 End If
-                Toto += 1
+                ind += 1
             End If
 
         Next
