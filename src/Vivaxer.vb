@@ -178,7 +178,7 @@ Public Class Vivaxer
                            TB_Detec.AppendText(Now.ToString & " Trame envoyée au Geopackage : " & CB_Canne.Text & Environment.NewLine)
 
                            Try
-                               t_gkg_det_insert.gpkg_insert_row_gdal(prj_gpkg_used, data, vivaxlastGPGGAtmp, CB_Canne.Text)
+                               t_gpkg_det_insert.gpkg_insert_row_gdal(prj_gpkg_used, data, vivaxlastGPGGAtmp, CB_Canne.Text)
                            Catch ex As Exception
                                Log("Erreur Geopackage : " & ex.Message)
                            End Try

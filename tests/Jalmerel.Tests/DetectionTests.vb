@@ -3,7 +3,7 @@ Public Class DetectionTests
     <Fact>
     Sub UneTrameCallatoEtUneGgaDeviennentUnPointDuDetector()
         Dim gpkg = CopieModele()
-        t_gkg_det_insert.gpkg_test(gpkg)
+        t_gpkg_det_insert.gpkg_test(gpkg)
 
         Dim detection = Assert.Single(LireDetections(gpkg))
         Assert.Equal("LOG", detection("det_type"))
@@ -20,7 +20,7 @@ Public Class DetectionTests
         Dim culture = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
         Try
-            t_gkg_det_insert.gpkg_test(gpkg)
+            t_gpkg_det_insert.gpkg_test(gpkg)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
@@ -30,7 +30,7 @@ Public Class DetectionTests
 
     <Fact>
     Sub CreateGpkgPointWkb_EcritUnPointWkb()
-        Dim wkb = t_gkg_det_insert.CreateGpkgPointWkb(-1.9386, 48.1375)
+        Dim wkb = t_gpkg_det_insert.CreateGpkgPointWkb(-1.9386, 48.1375)
         Assert.Equal(21, wkb.Length)
         Assert.Equal({1.0, 1.0, -1.9386, 48.1375}, {wkb(0), BitConverter.ToUInt32(wkb, 1), BitConverter.ToDouble(wkb, 5), BitConverter.ToDouble(wkb, 13)})
     End Sub
@@ -45,10 +45,10 @@ Public Class DetectionTests
 
     <Fact>
     Sub LesTramesSontDecoupeesEtCompletees()
-        Dim gga = t_gkg_det_insert.gps_process_nmea_to_list("$GPGGA,165749,4808.250,N,00156.316,W,1,04,1.0,91.1,M,,*32")
+        Dim gga = t_gpkg_det_insert.gps_process_nmea_to_list("$GPGGA,165749,4808.250,N,00156.316,W,1,04,1.0,91.1,M,,*32")
         Assert.Equal({"165749", "4808.250", "N", "00156.316", "W", "1", "04", "1.0", "91.1", "M", "", "", "", ""}, gga)
 
-        Dim loc = t_gkg_det_insert.gps_process_loc_to_list("LOG, LOC, 1000")
+        Dim loc = t_gpkg_det_insert.gps_process_loc_to_list("LOG, LOC, 1000")
         Assert.Equal({"LOG", " LOC", " 1000", "", "", "", "", "", "", "", "", ""}, loc)
     End Sub
 

@@ -69,7 +69,7 @@ Public Class ProjetTests
     <Fact>
     Sub OSGeo_Open_Layer_RendLaCoucheDetectorDuModele()
         Dim couche = t_osgeo.OSGeo_Open_Layer(CopieModele(), "Detector")
-        Assert.Equal(t_gkg_det_insert.dpkg_list_creator(), t_osgeo.osgeo_get_col_type(couche).Select(Function(c) c(0)))
+        Assert.Equal(t_gpkg_det_insert.gpkg_list_creator(), t_osgeo.osgeo_get_col_type(couche).Select(Function(c) c(0)))
 
         Dim texte = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".gpkg")
         File.WriteAllText(texte, "pas une base")

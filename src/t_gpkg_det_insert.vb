@@ -1,14 +1,13 @@
 Imports System.IO
-Module t_gkg_det_insert
+Module t_gpkg_det_insert
 
     ''' <summary>
     ''' Builds one Detector row from a locator frame and a GGA sentence and inserts it through
     ''' SQLite rather than OGR.
     ''' </summary>
-    Public Sub dpkg_insert_row_sqlite(CheminGpkg As String, trameCom As String, trameGps As String, HCanne As String)
+    Public Sub gpkg_insert_row_sqlite(CheminGpkg As String, trameCom As String, trameGps As String, HCanne As String)
 
-        Dim LsCol As New List(Of String)
-        LsCol = dpkg_list_creator()
+        Dim LsCol As List(Of String) = gpkg_list_creator()
 
         Dim LsValGetSet As New List(Of List(Of Object))
 
@@ -18,22 +17,20 @@ Module t_gkg_det_insert
         Dim geojStr As String
         Dim ptWkb As Byte()
 
-        Dim LsTrameCom As New List(Of String)
-        LsTrameCom = gps_process_loc_to_list(trameCom)
-        Dim LsTraMeGp As New List(Of String)
-        LsTraMeGp = gps_process_nmea_to_list(trameGps)
+        Dim LsTrameCom As List(Of String) = gps_process_loc_to_list(trameCom)
+        Dim LsTrameGps As List(Of String) = gps_process_nmea_to_list(trameGps)
 
         ' GGA indexes after the tag is dropped: 1/2 are latitude and hemisphere, 3/4 are longitude
         ' and hemisphere, so X is longitude and Y is latitude.
-        x_geoj = Process_exemple.ConvertNMEAToDecimal(LsTraMeGp(3), LsTraMeGp(4))
-        y_geoj = Process_exemple.ConvertNMEAToDecimal(LsTraMeGp(1), LsTraMeGp(2))
-        geojStr = Replace("POINT( " & x_geoj.ToString & " " & y_geoj.ToString & " )", ",", ".")
+        x_geoj = Process_exemple.ConvertNMEAToDecimal(LsTrameGps(3), LsTrameGps(4))
+        y_geoj = Process_exemple.ConvertNMEAToDecimal(LsTrameGps(1), LsTrameGps(2))
+        geojStr = Replace("POINT( " & x_geoj & " " & y_geoj & " )", ",", ".")
 
         ptWkb = CreateGpkgPointWkb(x_geoj, y_geoj)
 
         LsVal.Add(ptWkb)
         LsVal.AddRange(LsTrameCom)
-        LsVal.AddRange(LsTraMeGp)
+        LsVal.AddRange(LsTrameGps)
         LsVal.Add(y_geoj)
         LsVal.Add(x_geoj)
         LsVal.Add(HCanne)
@@ -41,7 +38,7 @@ Module t_gkg_det_insert
         ' The insert takes a list of rows, so the single row is wrapped in an outer list.
         LsValGetSet.Add(LsVal)
 
-        Dim isaedOne As Boolean = Slite_Insert_FromLList_P(CheminGpkg, "Detector", LsCol, LsValGetSet, False, "INSERT", 0, Nothing, Nothing)
+        Slite_Insert_FromLList_P(CheminGpkg, "Detector", LsCol, LsValGetSet, False, "INSERT", 0, Nothing, Nothing)
 
         Debug.Print("")
 
@@ -61,26 +58,23 @@ Module t_gkg_det_insert
     ''' '1000','640','19244','3','2','4','104','0',
     ''' </param>
     Public Sub gpkg_insert_row_gdal(cheminGpkg As String, trameCom As String, trameGps As String, HCanne As String)
-        ' Values must follow dpkg_list_creator order exactly: 12 locator fields, 14 GGA fields,
+        ' Values must follow gpkg_list_creator order exactly: 12 locator fields, 14 GGA fields,
         ' decimal lat, decimal long, height, timestamp, 30 in all.
-        Dim LsCol As New List(Of String)
-        LsCol = dpkg_list_creator()
+        Dim LsCol As List(Of String) = gpkg_list_creator()
         Dim LsVal As New List(Of Object)
         Dim x_geoj As String
         Dim y_geoj As String
-        Dim LsTrameCom As New List(Of String)
-        LsTrameCom = gps_process_loc_to_list(trameCom)
-        Dim LsTraMeGp As New List(Of String)
-        LsTraMeGp = gps_process_nmea_to_list(trameGps)
-        x_geoj = Process_exemple.ConvertNMEAToDecimal(LsTraMeGp(3), LsTraMeGp(4))
-        y_geoj = Process_exemple.ConvertNMEAToDecimal(LsTraMeGp(1), LsTraMeGp(2))
+        Dim LsTrameCom As List(Of String) = gps_process_loc_to_list(trameCom)
+        Dim LsTrameGps As List(Of String) = gps_process_nmea_to_list(trameGps)
+        x_geoj = Process_exemple.ConvertNMEAToDecimal(LsTrameGps(3), LsTrameGps(4))
+        y_geoj = Process_exemple.ConvertNMEAToDecimal(LsTrameGps(1), LsTrameGps(2))
         ' Example: 4808.250 N gives Y = 48.1375, and 00156.316 W gives X = -1.93860.
         Dim Point As New Point2d With {
             .X = CDbl(x_geoj),       ' valeur X
             .Y = CDbl(y_geoj)        ' valeur Y
         }
         LsVal.AddRange(LsTrameCom)
-        LsVal.AddRange(LsTraMeGp)
+        LsVal.AddRange(LsTrameGps)
         LsVal.Add(y_geoj)
         LsVal.Add(x_geoj)
         LsVal.Add(HCanne) ' gps_height_canne
@@ -93,8 +87,7 @@ Module t_gkg_det_insert
     End Sub
 
     Public Function gps_process_nmea_to_list(GpsTrame As String) As List(Of String)
-        Dim LsGpsTrame As New List(Of String)
-        LsGpsTrame = GpsTrame.Split(",").ToList
+        Dim LsGpsTrame As List(Of String) = GpsTrame.Split(",").ToList
         ' Drops the "$GPGGA" tag so that index 0 is the UTC time.
         LsGpsTrame.RemoveAt(0)                  '   supp: get NMEA 
         ' Drops the last field, which carries the *checksum.
@@ -108,8 +101,7 @@ Module t_gkg_det_insert
     End Function
 
     Public Function gps_process_loc_to_list(ComTrame As String) As List(Of String)
-        Dim LscomTrame As New List(Of String)
-        LscomTrame = ComTrame.Split(",").ToList
+        Dim LscomTrame As List(Of String) = ComTrame.Split(",").ToList
         ' Pads to 12 entries for the det_ columns. Items are not trimmed, so " LOC" keeps its
         ' leading space.
         For i As Integer = LscomTrame.Count To 11
@@ -123,7 +115,7 @@ Module t_gkg_det_insert
     ''' This order is the contract for every value list built here, and the OGR path also matches it
     ''' by index against the layer's field order.
     ''' </summary>
-    Function dpkg_list_creator() As List(Of String)
+    Function gpkg_list_creator() As List(Of String)
         Dim LsCol As New List(Of String)
         LsCol.Add("det_type")
         LsCol.Add("det_name_of_device")
@@ -166,7 +158,7 @@ Module t_gkg_det_insert
         Using ms As New MemoryStream()
             Using bw As New BinaryWriter(ms)
                 bw.Write(CByte(1))
-                bw.Write(CUInt(1))
+                bw.Write(CUInt(OSGeo.OGR.wkbGeometryType.wkbPoint))
                 bw.Write(lon)              ' X = longitude
                 bw.Write(lat)              ' Y = latitude
             End Using
