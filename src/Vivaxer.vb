@@ -56,8 +56,7 @@ Public Class Vivaxer
         Dim canne_Courant As String = BaseDeRegistreCommun.LireOption("HauteurCanne")
 
         'liste des cannes 
-        Dim list_canne As New List(Of String)()
-        list_canne = Liste_canne(canne_Courant)
+        Dim list_canne As List(Of String) = Liste_canne(canne_Courant)
 
         'affichage des valeurs 
         If Adresse_Courant <> "" Then

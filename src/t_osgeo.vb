@@ -36,8 +36,7 @@ Module t_osgeo
         If layer Is Nothing Then Throw New Exception("Couche " & GpkgTable & " absente de " & GpkgFichier)
         Dim layerDefn = layer.GetLayerDefn() ' Définition des attributs de la couche
         Dim feature As New Feature(layerDefn) ' Créer une nouvelle feature en utilisant la définition
-        Dim lsColVal As New List(Of List(Of Object))
-        lsColVal = OsGeo_Serialize_List_of_val(LsCol, lsVal, layer)
+        Dim lsColVal As List(Of List(Of Object)) = OsGeo_Serialize_List_of_val(LsCol, lsVal, layer)
 
         For Each ls As List(Of Object) In lsColVal
             feature.SetField(ls(0).ToString, ls(1))
@@ -69,9 +68,9 @@ Module t_osgeo
         Dim layerDefn As FeatureDefn = gpkglayer.GetLayerDefn()
         For i = 0 To layerDefn.GetFieldCount - 1
             Dim Ls As New List(Of String)
-            Dim geomDefn As FieldDefn = layerDefn.GetFieldDefn(i)
-            Ls.Add(geomDefn.GetName)
-            Ls.Add(geomDefn.GetFieldType.ToString)
+            Dim field As FieldDefn = layerDefn.GetFieldDefn(i)
+            Ls.Add(field.GetName)
+            Ls.Add(field.GetFieldType.ToString)
             LscoTypCol.Add(Ls)
         Next
         Return LscoTypCol
@@ -79,8 +78,7 @@ Module t_osgeo
 
     Function OsGeo_Serialize_List_of_val(listcol As List(Of String), listVal As List(Of Object), gpkgLayer As Layer) As List(Of List(Of Object))
 
-        Dim LscoTypCol As New List(Of List(Of String))
-        LscoTypCol = osgeo_get_col_type(gpkgLayer)
+        Dim LscoTypCol As List(Of List(Of String)) = osgeo_get_col_type(gpkgLayer)
         Dim LstLsColValSerialyz As New List(Of List(Of Object))
 
         Dim iter = 0
